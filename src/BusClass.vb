@@ -730,7 +730,7 @@ Public Class BusClass
                         Return ""
                     End If
 
-                Case RAKUTEN_TSUJO, RAKUTEN_KYODO, RAKUTEN_AUCTION, RAKUTEN_OKURIJO
+                Case RAKUTEN_TSUJO, RAKUTEN_KYODO, RAKUTEN_AUCTION, RAKUTEN_OKURIJO, RAKUTEN_PAY
 
                     Dim f_r_t() As String
                     Dim f_r_k() As String
