@@ -721,7 +721,7 @@ Public Class BusClass
                             Return ""
                         End If
                     ElseIf segColFirst = BASE.RAKUTEN_CONVENIENCE_PAY_SIKIBETU Then
-                        If segColCnt >= ReplaceNullValueAsLong(f_r_c(2), 0) Then
+                        If segColCnt >= ReplaceNullValueAsLong(f_r_cp(2), 0) Then
                             Return RAKUTEN_CONVENIENCE_PAY
                         Else
                             Return ""
