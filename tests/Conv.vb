@@ -35,6 +35,16 @@ Friend Class Conv
         Return Lines(line).Split(","c)(Array.IndexOf(heads, """" & header & """")).Trim(""""c)
     End Function
 
+    ''' <summary>The values under the headers, in the data line numbered from 1.</summary>
+    Public Function Cells(ByVal line As Integer, ByVal ParamArray headers As String()) As String()
+        Return headers.Select(Function(h) Cell(line, h)).ToArray()
+    End Function
+
+    ''' <summary>The values under a header, in every data line.</summary>
+    Public Function Column(ByVal header As String) As String()
+        Return Enumerable.Range(1, Lines.Length - 1).Select(Function(i) Cell(i, header)).ToArray()
+    End Function
+
     ''' <summary>Files other than the input left in the folder.</summary>
     Public Function Outputs() As String()
         Return Directory.GetFiles(Folder, "YPRFC_*")

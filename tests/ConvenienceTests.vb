@@ -20,7 +20,7 @@ Public Class ConvenienceTests
             New String() {"代引", "東京都千代田区3-3", "3000", "0", "", "", "", "", "", "", ""},
             New String() {"元払", "東京都千代田区3-3", "0", "0", "", "", "", "", "", "", ""}}
         For row As Integer = 1 To expected.Length
-            Assert.AreEqual(expected(row - 1), heads.Select(Function(h) c.Cell(row, h)).ToArray(), "row " & row)
+            Assert.AreEqual(expected(row - 1), c.Cells(row, heads), "row " & row)
         Next
     End Sub
 

@@ -1,10 +1,6 @@
 <TestFixture>
 Public Class EkessaiTests
 
-    Private Shared Function Column(ByVal c As Conv, ByVal header As String) As String()
-        Return Enumerable.Range(1, c.Lines.Length - 1).Select(Function(i) c.Cell(i, header)).ToArray()
-    End Function
-
     <Test>
     Public Sub BiddersSplitsPostalCodesAndCutsNumbers()
         Dim c = Conv.Run("BIDDERS", "注文番号,支払方法,送付先名,送付先住所,送付先電話番号,依頼主名,依頼主住所,メールアドレス,商品名" & vbLf &
@@ -12,8 +8,8 @@ Public Class EkessaiTests
             "B-12345,代金引換,佐藤 花子,東京都千代田区2-2,03-1111-2222,店 一郎,大阪府,,みかん" & vbLf)
         Assert.AreEqual("BIDDERS", c.Kind)
         Dim heads As String() = {"お客様側管理番号", "お客様指定配送種類", "お届け先郵便番号", "お届け先住所", "お届け先配達予告メール使用区分", "ご依頼主郵便番号", "ご依頼主住所"}
-        Assert.AreEqual(New String() {"030400001234567", "代引", "100-0001", "東京都千代田区1-1", "1", "530-0001", "大阪府大阪市北区2-2"}, heads.Select(Function(h) c.Cell(1, h)).ToArray())
-        Assert.AreEqual(New String() {"B-12345", "元払", "", "東京都千代田区2-2", "0", "", "大阪府"}, heads.Select(Function(h) c.Cell(2, h)).ToArray())
+        Assert.AreEqual(New String() {"030400001234567", "代引", "100-0001", "東京都千代田区1-1", "1", "530-0001", "大阪府大阪市北区2-2"}, c.Cells(1, heads))
+        Assert.AreEqual(New String() {"B-12345", "元払", "", "東京都千代田区2-2", "0", "", "大阪府"}, c.Cells(2, heads))
     End Sub
 
     <Test>
@@ -27,9 +23,9 @@ Public Class EkessaiTests
             "C1,K002,店 二郎" & vbLf & "H1,20260003,20260302,002" & vbLf & "S1,田中 三郎,100-0004,東京都千代田区4-4,03-4444-5555,041066" & vbLf & "G1,もも,4" & vbLf)
         Assert.AreEqual("EKESSAI", c.Kind)
         Dim y As String = Now.Year.ToString, nextYear As String = If(Now.Month >= 11, Now.Year + 1, Now.Year).ToString
-        Assert.AreEqual(New String() {"20260001", "20260002", "20260002", "20260002", "20260002", "20260002", "20260002", "20260003"}, Column(c, "お客様側管理番号"))
-        Assert.AreEqual(New String() {"ぶどう", "りんご", "りんご", "りんご", "みかん", "みかん", "みかん", "もも"}, Column(c, "品名"))
-        Assert.AreEqual(New String() {"高橋 次郎", "山田 太郎", "佐藤 花子", "鈴木 一郎"}, Column(c, "お届け先名称").Take(4).ToArray())
+        Assert.AreEqual(New String() {"20260001", "20260002", "20260002", "20260002", "20260002", "20260002", "20260002", "20260003"}, c.Column("お客様側管理番号"))
+        Assert.AreEqual(New String() {"ぶどう", "りんご", "りんご", "りんご", "みかん", "みかん", "みかん", "もも"}, c.Column("品名"))
+        Assert.AreEqual(New String() {"高橋 次郎", "山田 太郎", "佐藤 花子", "鈴木 一郎"}, c.Column("お届け先名称").Take(4).ToArray())
         Assert.AreEqual(New String() {"元払", "元払", "代引"}, {c.Cell(1, "お客様指定配送種類"), c.Cell(2, "お客様指定配送種類"), c.Cell(8, "お客様指定配送種類")})
         Assert.AreEqual(New String() {"", y & "0304", nextYear & "0215", "", y & "0410"}, {c.Cell(1, "配達希望日"), c.Cell(2, "配達希望日"), c.Cell(3, "配達希望日"), c.Cell(4, "配達希望日"), c.Cell(8, "配達希望日")})
         Assert.AreEqual(New String() {"", "52", "99", "", "56"}, {c.Cell(1, "配達希望時間帯"), c.Cell(2, "配達希望時間帯"), c.Cell(3, "配達希望時間帯"), c.Cell(4, "配達希望時間帯"), c.Cell(8, "配達希望時間帯")})
@@ -42,8 +38,8 @@ Public Class EkessaiTests
         For Each named As String In New String() {"EKESSAI", "EKESSAI_PCS"}
             Dim c = Conv.Run(named, plain)
             Assert.AreEqual("EKESSAI_PCS", c.Kind, named)
-            Assert.AreEqual(New String() {"20260011", "20260012"}, Column(c, "お客様側管理番号"), named)
-            Assert.AreEqual(New String() {"元払", "代引"}, Column(c, "お客様指定配送種類"), named)
+            Assert.AreEqual(New String() {"20260011", "20260012"}, c.Column("お客様側管理番号"), named)
+            Assert.AreEqual(New String() {"元払", "代引"}, c.Column("お客様指定配送種類"), named)
         Next
         Assert.AreEqual("ファイルの種別が判別できません。", Conv.Run("EKESSAI_PCS", "20260011,佐藤 花子,530-0001" & vbLf).Err)
     End Sub

@@ -29,12 +29,12 @@ Public Class RakutenTests
             "123456-20260304-0000012346,クレジットカード,3,2026-03-02,2026,12,25,530-0001,大阪府大阪市北区2-2,佐藤 花子,06-1234-5678,無効,0,5000,有効",
             "123456,銀行振込,1,,,,,530-0002,大阪府,鈴木 一郎,06-1111-2222,0,0,0,"))
         Assert.AreEqual("RAKUTEN_TSUJO", c.Kind)
-        Assert.AreEqual(New String() {"0304-0000012345", "0304-0000012346", "123456"}, {c.Cell(1, "お客様側管理番号"), c.Cell(2, "お客様側管理番号"), c.Cell(3, "お客様側管理番号")})
-        Assert.AreEqual(New String() {"代引", "元払", "元払"}, {c.Cell(1, "お客様指定配送種類"), c.Cell(2, "お客様指定配送種類"), c.Cell(3, "お客様指定配送種類")})
-        Assert.AreEqual(New String() {"チルド", "冷凍", ""}, {c.Cell(1, "保冷種別"), c.Cell(2, "保冷種別"), c.Cell(3, "保冷種別")})
+        Assert.AreEqual(New String() {"0304-0000012345", "0304-0000012346", "123456"}, c.Column("お客様側管理番号"))
+        Assert.AreEqual(New String() {"代引", "元払", "元払"}, c.Column("お客様指定配送種類"))
+        Assert.AreEqual(New String() {"チルド", "冷凍", ""}, c.Column("保冷種別"))
         Assert.AreEqual(New String() {"20260301", "20260304", "20261225"}, {c.Cell(1, "発送予定日"), c.Cell(1, "配達希望日"), c.Cell(2, "配達希望日")})
         Assert.AreEqual(New String() {"0", "1500", "0", "5000"}, {c.Cell(1, "損害要償額"), c.Cell(1, "代引金額"), c.Cell(2, "代引金額"), c.Cell(2, "損害要償額")})
-        Assert.AreEqual(New String() {"0", "有効"}, {c.Cell(1, "記事1"), c.Cell(2, "記事1")})
+        Assert.AreEqual(New String() {"0", "有効", ""}, c.Column("記事1"))
     End Sub
 
     <Test>
@@ -45,8 +45,8 @@ Public Class RakutenTests
             "1-20260304-0000012347,クレジット,常温,,,,,なし,100-0001,東京都,山田,03,0",
             "1-20260304-0000012348,クレジット,チルド,,,,,,100-0001,東京都,山田,03,0"))
         Assert.AreEqual("RAKUTEN_OKURIJO", c.Kind)
-        Assert.AreEqual(New String() {"チルド", "冷凍", "", "チルド"}, {c.Cell(1, "保冷種別"), c.Cell(2, "保冷種別"), c.Cell(3, "保冷種別"), c.Cell(4, "保冷種別")})
-        Assert.AreEqual(New String() {"53", "51", "00", "00"}, {c.Cell(1, "配達希望時間帯"), c.Cell(2, "配達希望時間帯"), c.Cell(3, "配達希望時間帯"), c.Cell(4, "配達希望時間帯")})
+        Assert.AreEqual(New String() {"チルド", "冷凍", "", "チルド"}, c.Column("保冷種別"))
+        Assert.AreEqual(New String() {"53", "51", "00", "00"}, c.Column("配達希望時間帯"))
         Assert.AreEqual("代引", c.Cell(1, "お客様指定配送種類"))
     End Sub
 
@@ -57,8 +57,8 @@ Public Class RakutenTests
             "1-20260304-0000012346,楽天ペイ,,,,,,100-0001,東京都,山田,03,0,0,0,0,02",
             "1-20260304-0000012347,楽天ペイ,,,,,,100-0001,東京都,山田,03,0,0,0,01,03"))
         Assert.AreEqual("RAKUTEN_PAY", c.Kind)
-        Assert.AreEqual(New String() {"代引", "6", "01", "1", "01"}, {c.Cell(1, "お客様指定配送種類"), c.Cell(1, "コンビニ等受取判別フラグ"), c.Cell(1, "通販業者コード"), c.Cell(1, "店舗コード"), c.Cell(1, "記事1")})
-        Assert.AreEqual(New String() {"元払", "0", "", "", ""}, {c.Cell(2, "お客様指定配送種類"), c.Cell(2, "コンビニ等受取判別フラグ"), c.Cell(2, "通販業者コード"), c.Cell(2, "店舗コード"), c.Cell(2, "記事1")})
-        Assert.AreEqual(New String() {"6", "03"}, {c.Cell(3, "コンビニ等受取判別フラグ"), c.Cell(3, "通販業者コード")})
+        Assert.AreEqual(New String() {"代引", "6", "01", "1", "01"}, c.Cells(1, "お客様指定配送種類", "コンビニ等受取判別フラグ", "通販業者コード", "店舗コード", "記事1"))
+        Assert.AreEqual(New String() {"元払", "0", "", "", ""}, c.Cells(2, "お客様指定配送種類", "コンビニ等受取判別フラグ", "通販業者コード", "店舗コード", "記事1"))
+        Assert.AreEqual(New String() {"6", "03"}, c.Cells(3, "コンビニ等受取判別フラグ", "通販業者コード"))
     End Sub
 End Class

@@ -9,25 +9,21 @@ Public Class YahooTests
         "shop-10005,田中 三郎,530-0004,大阪府大阪市北区5-5,06-5555-6666,,23時～24時," & vbLf
     Private Const Items As String = "Order ID,Line ID,Title,Quantity" & vbLf & "shop-10001,1,りんご,2" & vbLf & "shop-10001,2,みかん,3" & vbLf & "shop-10003,1,ぶどう,1" & vbLf
 
-    Private Shared Function Column(ByVal c As Conv, ByVal header As String) As String()
-        Return Enumerable.Range(1, c.Lines.Length - 1).Select(Function(i) c.Cell(i, header)).ToArray()
-    End Function
-
     <Test>
     Public Sub OrdersJoinTheirDetailRows()
         Dim c = Conv.Run("YAHOO", Orders, others:={Items})
         Assert.AreEqual("YAHOO", c.Kind)
-        Assert.AreEqual(New String() {"shop-10001", "shop-10001", "shop-10002", "shop-10003", "shop-10004", "shop-10005"}, Column(c, "お客様側管理番号"))
-        Assert.AreEqual(New String() {"りんご", "みかん", "", "ぶどう", "", ""}, Column(c, "品名"))
-        Assert.AreEqual(New String() {"20260304", "20260304", "", "", "", ""}, Column(c, "配達希望日"))
-        Assert.AreEqual(New String() {"52", "52", "51", "00", "00", ""}, Column(c, "配達希望時間帯"))
-        Assert.AreEqual(New String() {"代引", "代引", "元払", "元払", "代引", "元払"}, Column(c, "お客様指定配送種類"))
+        Assert.AreEqual(New String() {"shop-10001", "shop-10001", "shop-10002", "shop-10003", "shop-10004", "shop-10005"}, c.Column("お客様側管理番号"))
+        Assert.AreEqual(New String() {"りんご", "みかん", "", "ぶどう", "", ""}, c.Column("品名"))
+        Assert.AreEqual(New String() {"20260304", "20260304", "", "", "", ""}, c.Column("配達希望日"))
+        Assert.AreEqual(New String() {"52", "52", "51", "00", "00", ""}, c.Column("配達希望時間帯"))
+        Assert.AreEqual(New String() {"代引", "代引", "元払", "元払", "代引", "元払"}, c.Column("お客様指定配送種類"))
     End Sub
 
     <Test>
     Public Sub OrdersAloneConvertAndDetailsAloneFail()
         Dim c = Conv.Run("YAHOO", Orders)
-        Assert.AreEqual(New String() {"", "", "", "", ""}, Column(c, "品名"))
+        Assert.AreEqual(New String() {"", "", "", "", ""}, c.Column("品名"))
         Assert.AreEqual("Yahooのファイルの項目数が不足しています。", Conv.Run("YAHOO", Items, others:={Orders}).Err)
     End Sub
 
@@ -38,8 +34,8 @@ Public Class YahooTests
                          "shop-20002,佐藤 花子,530-0001,大阪府大阪市北区2-2,06-1234-5678,,,payment_a1" & vbLf,
                          others:={Items, "OrderId,LineId,Title,Quantity" & vbLf & "shop-20002,1,りんご,2" & vbLf & "shop-20002,2,みかん,3" & vbLf})
         Assert.AreEqual("YAHOO_V2_8", c.Kind)
-        Assert.AreEqual(New String() {"", "りんご", "みかん"}, Column(c, "品名"))
-        Assert.AreEqual(New String() {"代引", "元払", "元払"}, Column(c, "お客様指定配送種類"))
+        Assert.AreEqual(New String() {"", "りんご", "みかん"}, c.Column("品名"))
+        Assert.AreEqual(New String() {"代引", "元払", "元払"}, c.Column("お客様指定配送種類"))
         Assert.AreEqual("YAHOO_V2_8", Conv.Run("YAHOO_V2_8", "OrderId,ShipName" & vbLf & "shop-20003,山田 太郎" & vbLf).Kind)
     End Sub
 End Class

@@ -15,10 +15,6 @@ Public Class YupaTests
         Return String.Join(",", r) & vbLf
     End Function
 
-    Private Shared Function Values(ByVal c As Conv, ByVal line As Integer, ByVal ParamArray heads As String()) As String()
-        Return heads.Select(Function(h) c.Cell(line, h)).ToArray()
-    End Function
-
     <Test>
     Public Sub StandardRulesFollowTheCodes()
         Dim c = Conv.Run("YUPA_STANDARD", String.Join(",", Std) & vbLf &
@@ -30,12 +26,12 @@ Public Class YupaTests
             Row(Std, StdRow, "コンビニ等受取判別フラグ", "4", "店舗コード", "12"))
         Assert.AreEqual("YUPA_STANDARD", c.Kind)
         Dim heads As String() = {"予約確定識別コード", "コンビニ等受取判別フラグ", "発送予定日", "発送日", "複数個口数", "お届け先住所123", "代引金額", "損害要償額", "お届け先配達予告メール使用区分", "ご依頼主メールアドレス", "通販業者コード", "コンビニコード", "店舗コード", "店舗名", "認証番号"}
-        Assert.AreEqual(New String() {"DENKAKUTEI", "0", "", "20260302", "3", "東京都千代田区1-1", "1000", "5000", "1", "a@example.jp", "", "", "", "", ""}, Values(c, 1, heads))
-        Assert.AreEqual(New String() {"DENYOYAKU", "1", "20260301", "", "1", "東京都千代田区神田1-2", "1000", "", "0", "", "510001", "0001", "234567", "神田店", "1234567"}, Values(c, 2, heads))
-        Assert.AreEqual(New String() {"DENYOYAKU", "2", "20260301", "", "1", "大阪府大阪市北区梅田1-1", "0", "", "0", "", "", "", "234567", "神田店", "1234567"}, Values(c, 3, heads))
-        Assert.AreEqual(New String() {"6", "3", "1000", "5000", "01", "", "1", ""}, Values(c, 4, "コンビニ等受取判別フラグ", "複数個口数", "代引金額", "損害要償額", "通販業者コード", "コンビニコード", "店舗コード", "認証番号"))
-        Assert.AreEqual(New String() {"あ", ""}, Values(c, 5, "通販業者コード", "店舗コード"))
-        Assert.AreEqual(New String() {"0", "12", "1234567"}, Values(c, 6, "代引金額", "店舗コード", "認証番号"))
+        Assert.AreEqual(New String() {"DENKAKUTEI", "0", "", "20260302", "3", "東京都千代田区1-1", "1000", "5000", "1", "a@example.jp", "", "", "", "", ""}, c.Cells(1, heads))
+        Assert.AreEqual(New String() {"DENYOYAKU", "1", "20260301", "", "1", "東京都千代田区神田1-2", "1000", "", "0", "", "510001", "0001", "234567", "神田店", "1234567"}, c.Cells(2, heads))
+        Assert.AreEqual(New String() {"DENYOYAKU", "2", "20260301", "", "1", "大阪府大阪市北区梅田1-1", "0", "", "0", "", "", "", "234567", "神田店", "1234567"}, c.Cells(3, heads))
+        Assert.AreEqual(New String() {"6", "3", "1000", "5000", "01", "", "1", ""}, c.Cells(4, "コンビニ等受取判別フラグ", "複数個口数", "代引金額", "損害要償額", "通販業者コード", "コンビニコード", "店舗コード", "認証番号"))
+        Assert.AreEqual(New String() {"あ", ""}, c.Cells(5, "通販業者コード", "店舗コード"))
+        Assert.AreEqual(New String() {"0", "12", "1234567"}, c.Cells(6, "代引金額", "店舗コード", "認証番号"))
     End Sub
 
     <Test>
@@ -47,9 +43,9 @@ Public Class YupaTests
         Assert.AreEqual("YUPA_STANDARD2", c.Kind)
         Assert.AreEqual(4, c.Lines.Length)
         Dim heads As String() = {"保冷種別", "お届け先住所", "お届け先住所2", "お届け先住所3", "お届け先局留め区分", "お届け先局留め郵便局名", "コンビニ等受取認証番号"}
-        Assert.AreEqual(New String() {"1", "東京都千代田区", "神田1-2", "ビル3F", "1", "神田郵便局", ""}, Values(c, 1, heads))
-        Assert.AreEqual(New String() {"0", "東京都千代田区神田1-2", "", "3F", "0", "", "0013400"}, Values(c, 2, heads))
-        Assert.AreEqual(New String() {"0", "東京都千代田区", "神田1-2", "ビル3F", "0", "", "7654321"}, Values(c, 3, heads))
+        Assert.AreEqual(New String() {"1", "東京都千代田区", "神田1-2", "ビル3F", "1", "神田郵便局", ""}, c.Cells(1, heads))
+        Assert.AreEqual(New String() {"0", "東京都千代田区神田1-2", "", "3F", "0", "", "0013400"}, c.Cells(2, heads))
+        Assert.AreEqual(New String() {"0", "東京都千代田区", "神田1-2", "ビル3F", "0", "", "7654321"}, c.Cells(3, heads))
         Dim plain = Conv.Run("YUPA_STANDARD2", rows, "0")
         Assert.AreEqual(c.Lines.Skip(1).ToArray(), plain.Lines)
         Dim third = Conv.Run("YUPA_STANDARD3", rows)
