@@ -5,7 +5,7 @@ Public Class RakutenTests
     Private Const Okurijo As String = "受注番号,決済方法,配送区分,発送予定日,お届け日（年）,お届け日（月）,お届け日（日）,お届け時間,送付先郵便番号,送付先住所,送付先名,送付先電話番号,代引金額"
     Private Const Pay As String = "注文番号,支払方法名,配送区分,発送予定日,お届け日（年）,お届け日（月）,お届け日（日）,送付先郵便番号,送付先住所,送付先名,送付先電話番号,代引金額,代引消費税,保険金額,置き配フラグ,置き配場所"
 
-    ''' <summary>A file of the header and one row of as many values.</summary>
+    ''' <summary>A file of the header and the lines given, or of one empty row as wide as the header.</summary>
     Private Shared Function Rows(ByVal header As String, ByVal ParamArray lines As String()) As String
         If lines.Length = 0 Then lines = New String() {String.Join(",", New String(header.Split(","c).Length - 1) {})}
         Return header & vbLf & String.Join(vbLf, lines) & vbLf
