@@ -29,13 +29,14 @@ Public Class YahooTests
 
     <Test>
     Public Sub V2_8JoinsItsOwnDetailFile()
-        Dim c = Conv.Run("YAHOO_V2_8", "OrderId,ShipName,ShipZipCode,ShipAddress1,ShipPhoneNumber,ShipRequestDate,ShipRequestTime,PayMethod" & vbLf &
-                         "shop-20001,山田 太郎,100-0001,東京都千代田区1-1,03-1234-5678,2026/03/04,12:00-14:00,payment_d1" & vbLf &
-                         "shop-20002,佐藤 花子,530-0001,大阪府大阪市北区2-2,06-1234-5678,,,payment_a1" & vbLf,
+        Dim c = Conv.Run("YAHOO_V2_8", "OrderId,ShipName,ShipZipCode,ShipPrefecture,ShipCity,ShipAddress1,ShipAddress2,ShipPhoneNumber,ShipRequestDate,ShipRequestTime,PayMethod" & vbLf &
+                         "shop-20001,山田 太郎,100-0001,東京都,千代田区,丸の内1-9-1,グラントウキョウ5F,03-1234-5678,2026/03/04,12:00-14:00,payment_d1" & vbLf &
+                         "shop-20002,佐藤 花子,530-0001,大阪府,大阪市北区,梅田2-2,,06-1234-5678,,,payment_a1" & vbLf,
                          others:={Items, "OrderId,LineId,Title,Quantity" & vbLf & "shop-20002,1,りんご,2" & vbLf & "shop-20002,2,みかん,3" & vbLf})
         Assert.AreEqual("YAHOO_V2_8", c.Kind)
         Assert.AreEqual(New String() {"", "りんご", "みかん"}, c.Column("品名"))
         Assert.AreEqual(New String() {"代引", "元払", "元払"}, c.Column("お客様指定配送種類"))
+        Assert.AreEqual(New String() {"東京都千代田区丸の内1-9-1グラントウキョウ5F", "大阪府大阪市北区梅田2-2", "大阪府大阪市北区梅田2-2"}, c.Column("お届け先住所"))
         Assert.AreEqual("YAHOO_V2_8", Conv.Run("YAHOO_V2_8", "OrderId,ShipName" & vbLf & "shop-20003,山田 太郎" & vbLf).Kind)
     End Sub
 End Class
