@@ -962,8 +962,9 @@ Public Class BusClass
         TxtReadToDT = New DataTable
         Dim ctr As Integer
         ctr = 0
+        Dim fs As FileStream = Nothing
         Try
-            Dim fs As New FileStream(argPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            fs = New FileStream(argPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim sr As StreamReader = Nothing
             'Amazon用処理
             If m_Kind = AMAZON Then
@@ -1054,6 +1055,8 @@ Public Class BusClass
             sr.Close()
         Catch excExcept As Exception
             Throw excExcept
+        Finally
+            If Not fs Is Nothing Then fs.Close()
         End Try
         Return TxtReadToDT
     End Function
@@ -1064,8 +1067,9 @@ Public Class BusClass
         Dim TxtReadToDT As New DataTable
         Dim ctr As Integer
         ctr = 0
+        Dim fs As FileStream = Nothing
         Try
-            Dim fs As New FileStream(argPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            fs = New FileStream(argPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim sr As StreamReader = Nothing
             'Ｙーパック用処理
             sr = New StreamReader(fs, System.Text.Encoding.GetEncoding("UTF-8"))
@@ -1096,6 +1100,8 @@ Public Class BusClass
             sr.Close()
         Catch excExcept As Exception
             Throw excExcept
+        Finally
+            If Not fs Is Nothing Then fs.Close()
         End Try
         Return TxtReadToDT
     End Function
