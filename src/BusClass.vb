@@ -227,14 +227,14 @@ Public Class BusClass
             Dim Kakomi As String = FileBase(4)
             Dim Midasi As String = FileBase(5)
             '指定されたファイルが含まれているディレクトリ内にあるファイルをループする
-            Dim MeishaPath As String
-            Dim Fsuji As System.IO.FileInfo = New System.IO.FileInfo(argPath)
-            MeishaPath = YahooSubFileExist(argKind, argPath, Fsuji.DirectoryName.ToString(), Kugiri, Kakomi, Midasi)
+            Dim MeisaiPath As String
+            Dim fi As System.IO.FileInfo = New System.IO.FileInfo(argPath)
+            MeisaiPath = YahooSubFileExist(argKind, argPath, fi.DirectoryName.ToString(), Kugiri, Kakomi, Midasi)
             If argKind = YAHOO Then
                 '2つ目のファイルが同一Dirに存在する場合 Datatable取得
-                If MeishaPath <> "" Then
+                If MeisaiPath <> "" Then
                     Dim dtMeisai As New DataTable
-                    dtMeisai = TxtReadToDT(MeishaPath, Kugiri, Kakomi, Midasi)
+                    dtMeisai = TxtReadToDT(MeisaiPath, Kugiri, Kakomi, Midasi)
                     'Yahooの請求と明細のデータテーブルを連結する
                     dt = YahooCon_Main(argDT, dtMeisai)
                 Else
@@ -242,9 +242,9 @@ Public Class BusClass
                     dt = argDT.Copy
                 End If
             ElseIf argKind = YAHOO_V2_8 Then
-                If MeishaPath <> "" Then
+                If MeisaiPath <> "" Then
                     Dim dtMeisai As New DataTable
-                    dtMeisai = TxtReadToDT(MeishaPath, Kugiri, Kakomi, Midasi)
+                    dtMeisai = TxtReadToDT(MeisaiPath, Kugiri, Kakomi, Midasi)
                     'Yahooの請求と明細のデータテーブルを連結する
                     dt = YahooV2_8Con_Main(argDT, dtMeisai)
                 Else
