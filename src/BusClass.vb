@@ -1979,24 +1979,24 @@ Public Class BusClass
                     End If
                     If argCol = "配達希望日" Then
                         Dim tmpHopeYMD As String
-                        Dim SirYear As String
+                        Dim SysYear As String
                         ' The first four bytes are read as MMDD and prefixed with a year. The year
                         ' is this year, or next year when the month is 01 or 02 and today falls in
                         ' November or December. 0000 and blank mean no date.
                         tmpHopeYMD = MidB(argStr, 1, 4)
-                        SirYear = Now.ToString("yyyyMMddHHmmss")
+                        SysYear = Now.ToString("yyyyMMddHHmmss")
                         '送られてくる日付形式が"0101"で来る場合は、"0430"等、すでに処理を行った日付形式または、実年月日で送られてくるため
                         '判定を行い、やってくる"0101"等の形式の場合については、月で判定を行う。
                         '更に、やってくる"0101"の月を見て1,2月以降の場合は、"翌年"として取り扱う必要がある。
                         If (MidB(tmpHopeYMD, 1, 2) = "01" Or MidB(tmpHopeYMD, 1, 2) = "02") AndAlso
-                            (MidB(SirYear, 5, 2) = "11" Or MidB(SirYear, 5, 2) = "12") Then
-                            SirYear = Now.AddYears(1).ToString("yyyyMMddHHmmss")
+                            (MidB(SysYear, 5, 2) = "11" Or MidB(SysYear, 5, 2) = "12") Then
+                            SysYear = Now.AddYears(1).ToString("yyyyMMddHHmmss")
                         End If
 
                         If tmpHopeYMD = "0000" Or tmpHopeYMD.Trim = "" Then
                             strBuff = ""
                         Else
-                            strBuff = MidB(SirYear, 1, 4) & tmpHopeYMD
+                            strBuff = MidB(SysYear, 1, 4) & tmpHopeYMD
                         End If
                     End If
                     If argCol = "配達希望時間帯" Then
@@ -2795,12 +2795,12 @@ Public Class BusClass
         Dim i As Integer
 
         '一つでもSJISやEUC-JPに使われないバイトがあればUTF-8ではないと判断する
-        Dim existsNotNotUTF8 As Boolean = False
+        Dim existsNotUTF8 As Boolean = False
         For i = 0 To size - 1
             c1 = bytes(i)
             If c1 <= 6 OrElse c1 = &H7F OrElse c1 = &HFF Then
                 'SJISでもEUC-JPでも使われていないコードを見つけた時
-                existsNotNotUTF8 = True
+                existsNotUTF8 = True
                 If c1 = 0 AndAlso i < size - 1 AndAlso bytes(i + 1) <= &H7F Then
                     '次の文字とペアでUnicodeの可能性がある時
                     Return System.Text.Encoding.Unicode
@@ -2808,7 +2808,7 @@ Public Class BusClass
             End If
         Next
 
-        If existsNotNotUTF8 Then
+        If existsNotUTF8 Then
             'UTF-8ではないことがわかった時
             Return Nothing
         End If
