@@ -89,7 +89,6 @@ Public Class BusClass
         Dim FileKind_New As String = ""
         Dim FileBase() As String
         Dim TxtReadToDT As New DataTable
-        Dim YahooKoDT As DataTable
         Try
             ' Set first, because TxtReadToDT and StrSplit_Line read m_Kind to choose Amazon's
             ' encoding and tab handling. The lines below clear state left by the previous run.
@@ -229,7 +228,7 @@ Public Class BusClass
             '指定されたファイルが含まれているディレクトリ内にあるファイルをループする
             Dim MeisaiPath As String
             Dim fi As System.IO.FileInfo = New System.IO.FileInfo(argPath)
-            MeisaiPath = YahooSubFileExist(argKind, argPath, fi.DirectoryName.ToString(), Kugiri, Kakomi, Midasi)
+            MeisaiPath = YahooSubFileExist(argKind, argPath, fi.DirectoryName, Kugiri, Kakomi, Midasi)
             If argKind = YAHOO Then
                 '2つ目のファイルが同一Dirに存在する場合 Datatable取得
                 If MeisaiPath <> "" Then
@@ -1008,10 +1007,9 @@ Public Class BusClass
 
                 fs2.Read(bs, 0, bs.Length)
                 fs2.Close()
-                Dim ComdE As System.Text.Encoding = GetCode(bs)
+                GetCode(bs)
                 If m_encode = True Then     'utf8の場合
-                    Dim utf8Reader As StreamReader = New StreamReader(fs, System.Text.Encoding.UTF8)
-                    sr = utf8Reader
+                    sr = New StreamReader(fs, System.Text.Encoding.UTF8)
                     m_encode = False
                 End If
             End If
@@ -1856,12 +1854,9 @@ Public Class BusClass
                                     ' 45678, and 45678 × 67 = 3060426. "00002" gives 134, written
                                     ' 0000134. A non-digit among the five gives blank, and an
                                     ' empty value fails ToDecimal and is blanked by the Catch.
-                                    Dim str1 As String = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(strBuff, 7), 5)
-                                    Dim ns_str As String = str1
-                                    Dim no_str As String
+                                    Dim ns_str As String = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(strBuff, 7), 5)
                                     If System.Text.RegularExpressions.Regex.IsMatch(ns_str, "[^0-9]+") Then
-                                        no_str = ""
-                                        strBuff = no_str
+                                        strBuff = ""
                                     Else
                                         Dim intNo As Decimal
                                         Dim intNo2 As Decimal
@@ -1870,8 +1865,7 @@ Public Class BusClass
                                         intNo2 = intNo * 67
 
                                         If Convert.ToString(intNo2).Trim.Length < 7 Then    '178
-                                            no_str = Convert.ToString(intNo2).Trim.PadLeft(7, "0")
-                                            strBuff = no_str
+                                            strBuff = Convert.ToString(intNo2).Trim.PadLeft(7, "0")
                                         Else
                                             strBuff = Convert.ToString(intNo2).Trim
                                         End If
@@ -2623,12 +2617,9 @@ Public Class BusClass
                                 Try
                                     ' Same calculation, fed from m_kanri_cd: "X000020099" gives
                                     ' 00200, and 200 × 67 = 13400, written 0013400.
-                                    Dim str1 As String = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(m_kanri_cd, 7), 5)
-                                    Dim ns_str As String = str1
-                                    Dim no_str As String
+                                    Dim ns_str As String = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(m_kanri_cd, 7), 5)
                                     If System.Text.RegularExpressions.Regex.IsMatch(ns_str, "[^0-9]+") Then
-                                        no_str = ""
-                                        strBuff = no_str
+                                        strBuff = ""
                                     Else
                                         Dim intNo As Decimal
                                         Dim intNo2 As Decimal
@@ -2636,8 +2627,7 @@ Public Class BusClass
                                         intNo2 = intNo * 67
 
                                         If Convert.ToString(intNo2).Trim.Length < 7 Then    '134
-                                            no_str = Convert.ToString(intNo2).Trim.PadLeft(7, "0")
-                                            strBuff = no_str
+                                            strBuff = Convert.ToString(intNo2).Trim.PadLeft(7, "0")
                                         Else                                                '1500693
                                             strBuff = Convert.ToString(intNo2).Trim
                                         End If
