@@ -318,7 +318,7 @@ Public Class BusClass
     ''' collide. An order with three detail rows gives three rows repeating the order columns; an
     ''' order with none gives one row with DBNull detail columns.
     ''' </summary>
-    Private Shared Function YahooCon_Main(ByVal argMotoDT1 As DataTable, ByVal argMotoDT2 As DataTable) As Datatable
+    Private Shared Function YahooCon_Main(ByVal argMotoDT1 As DataTable, ByVal argMotoDT2 As DataTable) As DataTable
         Dim dt As New DataTable
         Try
             Dim ctr As Integer
@@ -374,7 +374,7 @@ Public Class BusClass
     ''' Same join as YahooCon_Main for the V2_8 layout, keyed on YAHOO_V2_8_KEY and prefixed with
     ''' Midasi_Yahoo_V2_8.
     ''' </summary>
-    Private Shared Function YahooV2_8Con_Main(ByVal argMotoDT1 As DataTable, ByVal argMotoDT2 As DataTable) As Datatable
+    Private Shared Function YahooV2_8Con_Main(ByVal argMotoDT1 As DataTable, ByVal argMotoDT2 As DataTable) As DataTable
         Dim dt As New DataTable
         Try
             Dim ctr As Integer
@@ -2045,7 +2045,7 @@ Public Class BusClass
                         ' An empty value means 0. The written value is blanked unless it is
                         ' exactly one character, but a longer value is still kept in
                         ' m_cvs_hanbetsu_cd and then matches none of the codes tested below.
-                        If argStr = string.Empty Then
+                        If argStr = String.Empty Then
                             m_cvs_hanbetsu_cd = "0"
                         Else
                             m_cvs_hanbetsu_cd = argStr
